@@ -73,9 +73,9 @@ Partial Class Form1
         If cleaned.Contains("sad") OrElse cleaned.Contains("unhappy") Then Return "i'm sorry you're feeling sad. what do you think caused it?"
         If cleaned.Contains("happy") OrElse cleaned.Contains("excited") Then Return "what makes you feel happy?"
         If cleaned.Contains("angry") OrElse cleaned.Contains("mad") Then Return "what usually makes you feel angry?"
+        If cleaned.StartsWith("i am not ") Then Return "why do you think you are not " & cleaned.Substring(9) & "?"
         ' Example: "i am stuck in my job" gives "how long have you been stuck in your job?".
         If cleaned.StartsWith("i am ") AndAlso cleaned.Length > 5 Then Return "how long have you been " & DeepReflect(cleaned.Substring(5)) & "?"
-        If cleaned.StartsWith("i am not ") Then Return "why do you think you are not " & cleaned.Substring(9) & "?"
         If cleaned.Contains("because") Then Return "is that the real reason?"
         If cleaned.StartsWith("why ") Then Return "what do you think?"
         If cleaned.StartsWith("i think ") Then Return "what makes you think that?"
@@ -106,7 +106,7 @@ Partial Class Form1
         If cleaned.Contains(" sleep ") OrElse cleaned.Contains(" tired ") OrElse cleaned.Contains(" exhausted ") OrElse cleaned.Contains(" rest ") Then Return sleepResponses(rnd.Next(sleepResponses.Length))
         If cleaned.ToLowerInvariant().Contains("i beg to differ") Then Return ibegtodifferResponses(rnd.Next(ibegtodifferResponses.Length))
         If cleaned.ToLowerInvariant().Contains("i disagree") OrElse cleaned.ToLowerInvariant().Contains("disagree") Then Return disagreeResponses(rnd.Next(disagreeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i challenge") OrElse cleaned.ToLowerInvariant().Contains("challenge that") OrElse cleaned.ToLowerInvariant().Contains("that’s not true") Then Return challengeResponses(rnd.Next(challengeResponses.Length))
+        If cleaned.ToLowerInvariant().Contains("i challenge") OrElse cleaned.ToLowerInvariant().Contains("challenge that") OrElse cleaned.ToLowerInvariant().Contains("that's not true") Then Return challengeResponses(rnd.Next(challengeResponses.Length))
         If cleaned.Trim().ToLowerInvariant().Contains("don't blame me") OrElse cleaned.Trim().ToLowerInvariant().Contains("dont blame me") Then Return dontblamemeResponses(rnd.Next(dontblamemeResponses.Length))
         If cleaned.ToLowerInvariant().Contains("don't judge") OrElse cleaned.ToLowerInvariant().Contains("stop accusing") OrElse cleaned.ToLowerInvariant().Contains("why are you saying") OrElse cleaned.ToLowerInvariant().Contains("you're wrong") Then Return defensiveResponses(rnd.Next(defensiveResponses.Length))
         If cleaned.ToLowerInvariant().Contains(" sorry") OrElse cleaned.ToLowerInvariant().Contains("apologize") OrElse cleaned.ToLowerInvariant().Contains("apologies") OrElse cleaned.ToLowerInvariant().Contains("forgive me") Then Return apologyResponses(rnd.Next(apologyResponses.Length))
@@ -115,7 +115,7 @@ Partial Class Form1
         If cleaned.ToLowerInvariant().Contains("i got upset") Then Return igotupsetResponses(rnd.Next(igotupsetResponses.Length))
         If cleaned.ToLowerInvariant().Contains("good for me") Then Return goodformeResponses(rnd.Next(goodformeResponses.Length))
         If cleaned.ToLowerInvariant().Contains("punched me") Then Return punchedmeResponses(rnd.Next(punchedmeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("ouch") Then Return punchedmeResponses(rnd.Next(punchedmeResponses.Length))
+        If cleaned.ToLowerInvariant().Contains("ouch") Then Return ouchResponses(rnd.Next(ouchResponses.Length))
         If cleaned.ToLowerInvariant().Contains("i thought") Then Return ithoughtResponses(rnd.Next(ithoughtResponses.Length))
         If cleaned.ToLowerInvariant().Contains("sure") Then Return sureResponses(rnd.Next(sureResponses.Length))
         If cleaned.ToLowerInvariant().Contains("i swear") Then Return iswearResponses(rnd.Next(iswearResponses.Length))
