@@ -768,7 +768,7 @@ Partial Class Form1
     Private Function MaybeUseName(baseResponse As String) As String
         If String.IsNullOrEmpty(userName) Then Return baseResponse
         ' One reply in five gets a name prefix.
-        If rnd.Next(5) = 0 Then Return String.Format("{0} {1}", NamePrefix(), baseResponse)
+        If rnd.Next(5) = 0 Then Return String.Format("{0}{1}", NamePrefix(), baseResponse)
         Return baseResponse
     End Function
 
