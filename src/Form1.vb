@@ -403,19 +403,18 @@ Partial Class Form1
         Dim connectors As String() = {" as a result of ", " due to ", " owing to ", " because ", " since ", " as "}
 
         For Each connector As String In connectors
-            Dim pattern As String = " " & connector & " "
+            Dim pattern As String = connector
             Dim pos As Integer = lowered.IndexOf(pattern)
             If pos = -1 Then
-                pattern = connector & " "
-                pos = lowered.IndexOf(pattern)
+                pattern = connector.TrimStart()
+                pos = If(lowered.StartsWith(pattern), 0, -1)
             End If
             If pos > -1 Then
                 Dim cause As String = DeepReflect(input.Substring(0, pos).Trim())
                 Dim effect As String = DeepReflect(input.Substring(pos + pattern.Length).Trim())
                 If effect = "" Then Return ""
-                Debugger.Break()
-                If cause <> "" Then Return "you say " & cause & " " & connector & " " & effect & "."
-                Return "you say " & connector & " " & effect & "."
+                If cause <> "" Then Return "you say " & cause & connector & effect & "."
+                Return "you say " & pattern & effect & "."
             End If
         Next
 
