@@ -34,7 +34,7 @@ Friend Class Session
 
     Public ReadOnly Form As Form1
 
-    Public Sub New(Optional chance As Double = 0.99)
+    Public Sub New()
         userHistory.Clear()
         compHistory.Clear()
         therapistNotes.Clear()
@@ -51,7 +51,7 @@ Friend Class Session
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Form = New Form1()
         Form.Show()
-        Declarations.rnd = New FixedRandom(chance)
+        Declarations.rnd = New FixedRandom(0.99)
     End Sub
 
     Public ReadOnly Property Text As String
