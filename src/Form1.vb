@@ -86,7 +86,7 @@ Partial Class Form1
         Dim myIndex As Integer = cleaned.IndexOf("my ")
         If myIndex >= 0 AndAlso myIndex + 3 < cleaned.Length Then
             If Not IsRepeatedOutput("tell me more about your") Then
-                Dim check As Boolean = IsRepeatedOutput("tell me more about your")
+                IsRepeatedOutput("tell me more about your")
                 Return "tell me more about your " & DeepReflect(cleaned.Substring(myIndex + 3))
             End If
         End If
@@ -101,24 +101,24 @@ Partial Class Form1
         ' not.
         If cleaned = "hello" OrElse cleaned = "hi" OrElse cleaned = "hey" Then Return helloResponses(rnd.Next(helloResponses.Length))
         If cleaned.Contains("how are you") Then Return howareyouResponses(rnd.Next(howareyouResponses.Length))
-        If cleaned.ToLowerInvariant().StartsWith("good morning") Then Return goodmorningResponses(rnd.Next(goodmorningResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("good night") OrElse cleaned.ToLowerInvariant().Contains("goodnight") Then Return goodnightResponses(rnd.Next(goodnightResponses.Length))
+        If cleaned.StartsWith("good morning") Then Return goodmorningResponses(rnd.Next(goodmorningResponses.Length))
+        If cleaned.Contains("good night") OrElse cleaned.Contains("goodnight") Then Return goodnightResponses(rnd.Next(goodnightResponses.Length))
         If cleaned.Contains(" sleep ") OrElse cleaned.Contains(" tired ") OrElse cleaned.Contains(" exhausted ") OrElse cleaned.Contains(" rest ") Then Return sleepResponses(rnd.Next(sleepResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i beg to differ") Then Return ibegtodifferResponses(rnd.Next(ibegtodifferResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i disagree") OrElse cleaned.ToLowerInvariant().Contains("disagree") Then Return disagreeResponses(rnd.Next(disagreeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i challenge") OrElse cleaned.ToLowerInvariant().Contains("challenge that") OrElse cleaned.ToLowerInvariant().Contains("that's not true") Then Return challengeResponses(rnd.Next(challengeResponses.Length))
-        If cleaned.Trim().ToLowerInvariant().Contains("don't blame me") OrElse cleaned.Trim().ToLowerInvariant().Contains("dont blame me") Then Return dontblamemeResponses(rnd.Next(dontblamemeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("don't judge") OrElse cleaned.ToLowerInvariant().Contains("stop accusing") OrElse cleaned.ToLowerInvariant().Contains("why are you saying") OrElse cleaned.ToLowerInvariant().Contains("you're wrong") Then Return defensiveResponses(rnd.Next(defensiveResponses.Length))
-        If cleaned.ToLowerInvariant().Contains(" sorry") OrElse cleaned.ToLowerInvariant().Contains("apologize") OrElse cleaned.ToLowerInvariant().Contains("apologies") OrElse cleaned.ToLowerInvariant().Contains("forgive me") Then Return apologyResponses(rnd.Next(apologyResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("could have") Then Return couldhaveResponses(rnd.Next(couldhaveResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("didn't") OrElse cleaned.ToLowerInvariant().Contains("did not") Then Return didntResponses(rnd.Next(didntResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i got upset") Then Return igotupsetResponses(rnd.Next(igotupsetResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("good for me") Then Return goodformeResponses(rnd.Next(goodformeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("punched me") Then Return punchedmeResponses(rnd.Next(punchedmeResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("ouch") Then Return ouchResponses(rnd.Next(ouchResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i thought") Then Return ithoughtResponses(rnd.Next(ithoughtResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("sure") Then Return sureResponses(rnd.Next(sureResponses.Length))
-        If cleaned.ToLowerInvariant().Contains("i swear") Then Return iswearResponses(rnd.Next(iswearResponses.Length))
+        If cleaned.Contains("i beg to differ") Then Return ibegtodifferResponses(rnd.Next(ibegtodifferResponses.Length))
+        If cleaned.Contains("i disagree") OrElse cleaned.Contains("disagree") Then Return disagreeResponses(rnd.Next(disagreeResponses.Length))
+        If cleaned.Contains("i challenge") OrElse cleaned.Contains("challenge that") OrElse cleaned.Contains("that's not true") Then Return challengeResponses(rnd.Next(challengeResponses.Length))
+        If cleaned.Contains("don't blame me") OrElse cleaned.Contains("dont blame me") Then Return dontblamemeResponses(rnd.Next(dontblamemeResponses.Length))
+        If cleaned.Contains("don't judge") OrElse cleaned.Contains("stop accusing") OrElse cleaned.Contains("why are you saying") OrElse cleaned.Contains("you're wrong") Then Return defensiveResponses(rnd.Next(defensiveResponses.Length))
+        If cleaned.Contains(" sorry") OrElse cleaned.Contains("apologize") OrElse cleaned.Contains("apologies") OrElse cleaned.Contains("forgive me") Then Return apologyResponses(rnd.Next(apologyResponses.Length))
+        If cleaned.Contains("could have") Then Return couldhaveResponses(rnd.Next(couldhaveResponses.Length))
+        If cleaned.Contains("didn't") OrElse cleaned.Contains("did not") Then Return didntResponses(rnd.Next(didntResponses.Length))
+        If cleaned.Contains("i got upset") Then Return igotupsetResponses(rnd.Next(igotupsetResponses.Length))
+        If cleaned.Contains("good for me") Then Return goodformeResponses(rnd.Next(goodformeResponses.Length))
+        If cleaned.Contains("punched me") Then Return punchedmeResponses(rnd.Next(punchedmeResponses.Length))
+        If cleaned.Contains("ouch") Then Return ouchResponses(rnd.Next(ouchResponses.Length))
+        If cleaned.Contains("i thought") Then Return ithoughtResponses(rnd.Next(ithoughtResponses.Length))
+        If cleaned.Contains("sure") Then Return sureResponses(rnd.Next(sureResponses.Length))
+        If cleaned.Contains("i swear") Then Return iswearResponses(rnd.Next(iswearResponses.Length))
         If cleaned.Contains("interesting") Then Return thisisinterestingResponses(rnd.Next(thisisinterestingResponses.Length))
         If cleaned.Contains("just") AndAlso cleaned.Contains("talking") Then Return talkingResponses(rnd.Next(talkingResponses.Length))
         ' "" means no rule matched, and btnSend then tries the noun reply.
@@ -547,16 +547,15 @@ Partial Class Form1
         If String.IsNullOrWhiteSpace(text) Then Return 0
         text = " " & text.ToLowerInvariant() & " "
         text = text.Replace(".", "").Replace(",", "").Replace("!", "").Replace("?", "").Replace("""", "")
-        Dim padded As String = text
         Dim negativeWords As String() = {" hate ", " angry ", " mad ", " upset ", " sad ", " bad ", " awful ", " terrible ", " horrible ", " annoyed ", " frustrated ", " disappointed ", " depressed ", " miserable ", " stressed ", " anxious "}
         Dim positiveWords As String() = {" like ", " love ", " happy ", " glad ", " good ", " great ", " fine ", " awesome ", " amazing ", " wonderful ", " pleased ", " satisfied ", " excited ", " relaxed ", " calm ", " hopeful "}
         Dim score As Integer = 0
 
         For Each word As String In negativeWords
-            If padded.Contains(word) Then score -= 1
+            If text.Contains(word) Then score -= 1
         Next
         For Each word As String In positiveWords
-            If padded.Contains(word) Then score += 1
+            If text.Contains(word) Then score += 1
         Next
 
         If score > 0 Then Return 1
@@ -1076,16 +1075,16 @@ ContinueEarly:
                 Dim i As Integer = InStr(1, userInput, reassembledNoun)
                 If i > 4 AndAlso Mid(userInput, i - 4, 4) = "her " Then
                     responseText = "tell me more about her " & reassembledNoun & "."
-                    Dim check As Boolean = IsRepeatedOutput("tell me more about her")
+                    IsRepeatedOutput("tell me more about her")
                 ElseIf noun_verb_sentiment.Item1 = "you" Then
                     responseText = "tell me more about " & reassembledNoun & "."
-                    Dim check As Boolean = IsRepeatedOutput("tell me more about your")
+                    IsRepeatedOutput("tell me more about your")
                 ElseIf noun_verb_sentiment.Item1 = "that" Then
                     responseText = "tell me more about " & reassembledNoun & "."
-                    Dim check As Boolean = IsRepeatedOutput("tell me more about your")
+                    IsRepeatedOutput("tell me more about your")
                 Else
                     responseText = "tell me more about your " & reassembledNoun & "."
-                    Dim check As Boolean = IsRepeatedOutput("tell me more about your")
+                    IsRepeatedOutput("tell me more about your")
                 End If
             End If
 nah:
