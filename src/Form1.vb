@@ -961,26 +961,26 @@ Partial Class Form1
             Exit Sub
         End If
         '6. try a multi-layer interpretation (conditionals like "because", "since")
-        Dim rawInput As String = MultiLayerReassemble(userInput)
+        Dim reassembled As String = MultiLayerReassemble(userInput)
         ' Runs before ElizaResponse, so an input starting "i feel " gets "you seem to feel ..."
         ' here and reaches ElizaResponse only when this returned "".
-        If rawInput <> "" Then
+        If reassembled <> "" Then
             ' Add mood phrasing if no overwhelming feeling
-            If moodStarter <> "" AndAlso rawInput <> "" Then
-                rawInput = moodStarter & rawInput
+            If moodStarter <> "" AndAlso reassembled <> "" Then
+                reassembled = moodStarter & reassembled
             End If
 
-            Await TypeText(rawInput, Color.LightSkyBlue)
+            Await TypeText(reassembled, Color.LightSkyBlue)
             btnSend.Enabled = True
             Exit Sub
         End If
 
         '7. extract a noun and determine sentiment
-        Dim noun_verb_sentiment = ExtractNounAndVerb(userInput)
+        Dim nounAndVerb = ExtractNounAndVerb(userInput)
         Dim sentiment = GetSentiment(userInput)
 
         '7. Contradiction before response
-        Dim contradictionMsg = DetectContradiction(noun_verb_sentiment.Item1, sentiment)
+        Dim contradictionMsg = DetectContradiction(nounAndVerb.Item1, sentiment)
         If contradictionMsg <> "" Then
             ' The check itself marks the message as used, so this contradiction line is skipped
             ' for the next 20 recorded outputs and the turn falls through to the other replies.
@@ -991,14 +991,14 @@ Partial Class Form1
             Await TypeText(contradictionMsg, Color.LightSalmon)
             ' This path exits before the shared RememberStatement below, so it records the
             ' statement here; the jump to ContinueEarly records it only once.
-            RememberStatement(noun_verb_sentiment.Item1, sentiment, userInput)
+            RememberStatement(nounAndVerb.Item1, sentiment, userInput)
             btnSend.Enabled = True
             Exit Sub
         End If
 ContinueEarly:
 
         'record statement regardless of contradiction.
-        RememberStatement(noun_verb_sentiment.Item1, sentiment, userInput)
+        RememberStatement(nounAndVerb.Item1, sentiment, userInput)
         Dim str_response = EmotionalResponse()
         If str_response <> "" AndAlso Not IsRepeatedOutput(str_response) Then
             AppendText(str_response & vbCrLf & vbCrLf, Color.LightCoral)
@@ -1009,7 +1009,7 @@ ContinueEarly:
         Dim avoidance As String = ""
         ' Runs before RememberTopic further down, so a topic named in this message has not yet
         ' gained its +2 when bestTopic is chosen.
-        avoidance = DetectAvoidance(noun_verb_sentiment.Item1)
+        avoidance = DetectAvoidance(nounAndVerb.Item1)
         If avoidance <> "" AndAlso rnd.NextDouble() < 0.4 Then
             Await TypeText(avoidance, Color.Plum)
             btnSend.Enabled = True
@@ -1051,16 +1051,16 @@ ContinueEarly:
 
         '10. noun logic if not Eliza worthy
         'clean first
-        Dim reassembledNoun = noun_verb_sentiment.Item1
+        Dim cleanedNoun = nounAndVerb.Item1
         ' Keeps only ASCII letters and digits, so the topic key and the reply hold no punctuation.
-        reassembledNoun = System.Text.RegularExpressions.Regex.Replace(reassembledNoun, "[^a-zA-Z0-9]", "")
-        If reassembledNoun <> "" Then
+        cleanedNoun = System.Text.RegularExpressions.Regex.Replace(cleanedNoun, "[^a-zA-Z0-9]", "")
+        If cleanedNoun <> "" Then
             ' Recorded as a topic whether or not the noun reply is used.
-            RememberTopic(reassembledNoun)
+            RememberTopic(cleanedNoun)
 
             ' Prefer high-weight topics first
             Dim nounScore As Integer = 1
-            If keywordWeights.ContainsKey(reassembledNoun) Then nounScore = keywordWeights(reassembledNoun)
+            If keywordWeights.ContainsKey(cleanedNoun) Then nounScore = keywordWeights(cleanedNoun)
             ' Ties go to the noun reply. An unweighted noun scores 1, so it replaces an Eliza
             ' reply whose keyword score is 0 or 1.
             If nounScore >= bestScore Then
@@ -1068,22 +1068,22 @@ ContinueEarly:
                 ' share one cooldown. Once either fires, noun replies stop until "tell me more
                 ' about your" leaves the 20-entry output history.
                 If IsRepeatedOutput("tell me more about your") = True Then GoTo nah
-                If IsRepeatedOutput("tell me more about your " + reassembledNoun + ".") = True Then GoTo nah
+                If IsRepeatedOutput("tell me more about your " + cleanedNoun + ".") = True Then GoTo nah
                 bestScore = nounScore
                 ' InStr is 1-based, and i > 4 means four characters precede the noun. Example:
                 ' with noun "dog" in "i love her dog", the reply is "tell me more about her dog."
-                Dim i As Integer = InStr(1, userInput, reassembledNoun)
+                Dim i As Integer = InStr(1, userInput, cleanedNoun)
                 If i > 4 AndAlso Mid(userInput, i - 4, 4) = "her " Then
-                    responseText = "tell me more about her " & reassembledNoun & "."
+                    responseText = "tell me more about her " & cleanedNoun & "."
                     IsRepeatedOutput("tell me more about her")
-                ElseIf noun_verb_sentiment.Item1 = "you" Then
-                    responseText = "tell me more about " & reassembledNoun & "."
+                ElseIf nounAndVerb.Item1 = "you" Then
+                    responseText = "tell me more about " & cleanedNoun & "."
                     IsRepeatedOutput("tell me more about your")
-                ElseIf noun_verb_sentiment.Item1 = "that" Then
-                    responseText = "tell me more about " & reassembledNoun & "."
+                ElseIf nounAndVerb.Item1 = "that" Then
+                    responseText = "tell me more about " & cleanedNoun & "."
                     IsRepeatedOutput("tell me more about your")
                 Else
-                    responseText = "tell me more about your " & reassembledNoun & "."
+                    responseText = "tell me more about your " & cleanedNoun & "."
                     IsRepeatedOutput("tell me more about your")
                 End If
             End If
