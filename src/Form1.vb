@@ -923,7 +923,7 @@ Partial Class Form1
             Exit Sub
         End If
 
-        '2. if we've repeated an earlier statement, remind the user
+        'if we've repeated an earlier statement, remind the user
         If IsRepeatedInput(userInput) Then
             ' Leaving here skips decay, emotion analysis and goal tracking, so a repeated line
             ' changes no conversation state, and IsRepeatedInput does not store it either.
@@ -932,7 +932,7 @@ Partial Class Form1
             Exit Sub
         End If
 
-        '2b. Housekeeping. Decay old topics.
+        'Housekeeping. Decay old topics.
         DecayTopics()
 
         'analysis
@@ -945,7 +945,7 @@ Partial Class Form1
 
         UpdateGoalProgress(userInput)
 
-        '4. update mood from emotional weights (internal awareness)
+        'update mood from emotional weights (internal awareness)
         UpdateMood()
 
         'Moodpreface for personalized start.
@@ -960,7 +960,7 @@ Partial Class Form1
             btnSend.Enabled = True
             Exit Sub
         End If
-        '6. try a multi-layer interpretation (conditionals like "because", "since")
+        'try a multi-layer interpretation (conditionals like "because", "since")
         Dim reassembled As String = MultiLayerReassemble(userInput)
         ' Runs before ElizaResponse, so an input starting "i feel " gets "you seem to feel ..."
         ' here and reaches ElizaResponse only when this returned "".
@@ -975,11 +975,11 @@ Partial Class Form1
             Exit Sub
         End If
 
-        '7. extract a noun and determine sentiment
+        'extract a noun and determine sentiment
         Dim nounAndVerb = ExtractNounAndVerb(userInput)
         Dim sentiment = GetSentiment(userInput)
 
-        '7. Contradiction before response
+        'Contradiction before response
         Dim contradictionMsg = DetectContradiction(nounAndVerb.Item1, sentiment)
         If contradictionMsg <> "" Then
             ' The check itself marks the message as used, so this contradiction line is skipped
@@ -1005,7 +1005,7 @@ ContinueEarly:
             btnSend.Enabled = True
             Exit Sub
         End If
-        '8. Insert Avoidance
+        'Insert Avoidance
         Dim avoidance As String = ""
         ' Runs before RememberTopic further down, so a topic named in this message has not yet
         ' gained its +2 when bestTopic is chosen.
@@ -1035,7 +1035,7 @@ ContinueEarly:
             Exit Sub
         End If
 
-        '9. generate responses in priority order
+        'generate responses in priority order
         Dim bestScore As Integer = 0
         Dim responseText As String = ""
 
@@ -1049,7 +1049,7 @@ ContinueEarly:
             responseText = elizaMatch
         End If
 
-        '10. noun logic if not Eliza worthy
+        'noun logic if not Eliza worthy
         'clean first
         Dim cleanedNoun = nounAndVerb.Item1
         ' Keeps only ASCII letters and digits, so the topic key and the reply hold no punctuation.
@@ -1090,7 +1090,7 @@ ContinueEarly:
 nah:
         End If
 
-        '11. Final output or fallback
+        'Final output or fallback
         If responseText <> "" Then
             responseText = MaybeUseName(responseText)
             ' Index 8 to 15, since the upper bound of Next is excluded.
