@@ -86,7 +86,6 @@ Partial Class Form1
         Dim myIndex As Integer = cleaned.IndexOf("my ")
         If myIndex >= 0 AndAlso myIndex + 3 < cleaned.Length Then
             If Not IsRepeatedOutput("tell me more about your") Then
-                IsRepeatedOutput("tell me more about your")
                 Return "tell me more about your " & DeepReflect(cleaned.Substring(myIndex + 3))
             End If
         End If
